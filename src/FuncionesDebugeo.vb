@@ -10,7 +10,9 @@ Public Class FuncionesDebugeo
                                  "'" & Replace(sMensaje, "'", "''") & "' , " &
                                  "'" & sFecha & "' , " &
                                  "'" & sHora & "')"
-            ObjSql.EjecutaQuerySQL(sCad, "SERVER=203.0.113.10;User ID=sa;PWD=<password>;Initial Catalog=Sistemas")
+            ' La cadena de conexión sale de la llave "ConexionSistemas" del archivo de configuración.
+            ObjSql.EjecutaQuerySQL(sCad, If(System.Configuration.ConfigurationManager.AppSettings("ConexionSistemas"),
+                                            "SERVER=203.0.113.10;User ID=sa;PWD=<password>;Initial Catalog=Sistemas"))
 
             Return ""
         Catch ex As Exception
