@@ -134,8 +134,6 @@ Public Class FuncionesEspecificas
             Select Case varAsigna
                 Case 1
                     str_Fecha_DevolverV = DateAdd("d", -2, datFecha_Mod)
-                Case 2
-                    str_Fecha_DevolverV = DateAdd("d", -3, datFecha_Mod)
                 Case 7
                     str_Fecha_DevolverV = DateAdd("d", -1, datFecha_Mod)
             End Select
@@ -335,15 +333,6 @@ Public Class FuncionesEspecificas
     End Function
 
     Public Function RealizaSumaServidor10(ByVal Valor1 As String, ByVal Valor2 As String, ByVal OperacionAritmetica As String, ByVal NoDecimales As Integer)
-        Dim base As Integer
-        Dim Contador As Integer
-        If NoDecimales > 0 Then
-            base = 1
-            For Contador = 1 To NoDecimales
-                base = base * 10
-            Next
-        End If
-
         Valor1 = Valor1.Replace(",", ".")
         Valor2 = Valor2.Replace(",", ".")
 
@@ -362,11 +351,7 @@ Public Class FuncionesEspecificas
             reint = CDbl(str1) / CDbl(str2)
         End If
 
-        If NoDecimales > 0 Then
-            sr = reint / base
-        Else
-            sr = reint
-        End If
+        sr = reint
         Return sr.Replace(",", ".")
     End Function
     Private Function FormateaDatoServidor10(ByVal sValor As String, ByVal iDecimales As Integer) As String
@@ -575,15 +560,22 @@ Public Class FuncionesEspecificas
             sDiaNac.Length = 0 Or sMesNac.Length = 0 Or sAnioNac.Length = 0 Then
             arrResp(0) = "0"
             arrResp(1) = "Falta Datos"
-            Exit Function
+            Return arrResp
         End If
 
         If sNombre.Length < 3 Or sPaterno.Length < 3 Or sMaterno.Length < 3 Then
             arrResp(0) = "0"
             arrResp(1) = "Nombre, Apellido Paterno o Apellido Materno Erroneo"
-            Exit Function
+            Return arrResp
         End If
 
+        'Primera letra y primera vocal interna del paterno, inicial del materno y del nombre, y AAMMDD
+        sPaterno = objF.Quita_Acentos(sPaterno).ToUpper
+        arrResp(0) = "1"
+        arrResp(1) = sPaterno.Substring(0, 1) & sPaterno.Substring(sPaterno.IndexOfAny("AEIOU".ToCharArray, 1), 1) &
+                     objF.Quita_Acentos(sMaterno.Substring(0, 1) & sNombre.Substring(0, 1)).ToUpper &
+                     Right(sAnioNac, 2) & Right("0" & sMesNac, 2) & Right("0" & sDiaNac, 2)
+        Return arrResp
 
     End Function
 

@@ -4,9 +4,10 @@ Public Class Validaciones
 #Region "Verifica Estructura y Contenido en DATASET"
     '-----------------------------------------------------------------------------------------
     'OBJETIVO:          Verificar que exista Información en Un DataSet
-    'ENTRADA DE DATOS:  Dataset, Número de Tabla (Full o Paginada)
+    'ENTRADA DE DATOS:  Dataset, Nombre o Número de Tabla (Full o Paginada)
     'REGRESA:           True/False
-    Public Function ExisteInfoEnDATASET(ByVal ds_Informacion As DataSet, ByVal int_NoTabla As Integer) As Boolean
+    Public Function ExisteInfoEnDATASET(ByVal ds_Informacion As DataSet, ByVal int_NoTabla As Object) As Boolean
+        If IsNumeric(int_NoTabla) Then int_NoTabla = CInt(int_NoTabla)
         If Not ds_Informacion Is Nothing Then
             If ds_Informacion.Tables.Count > 0 Then
                 If Not ds_Informacion.Tables(int_NoTabla) Is Nothing Then
@@ -266,7 +267,7 @@ Public Class Validaciones
             varTablas = str_Tabla
         End If
 
-        For iIndex = 1 To ds_General.Tables(0).Rows.Count
+        For iIndex = 1 To ds_General.Tables(varTablas).Rows.Count
             If ds_General.Tables(varTablas).Rows(iIndex - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then
                 Return True
             End If
@@ -288,7 +289,7 @@ Public Class Validaciones
                 varTablas = str_Tabla
             End If
 
-            For iIndex = 1 To ds_General.Tables(0).Rows.Count
+            For iIndex = 1 To ds_General.Tables(varTablas).Rows.Count
                 If ds_General.Tables(varTablas).Rows(iIndex - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then
                     Return ds_General.Tables(varTablas).Rows(iIndex - 1).Item(CampoInformacion_En_DataSet)
                 End If
