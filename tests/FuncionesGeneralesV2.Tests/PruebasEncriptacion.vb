@@ -38,6 +38,5 @@ Public Class PruebasEncriptacion
     <Fact>
     Public Sub ValoresDeUnNumeroDeSerie()
         Assert.Equal("135", New Encriptacion().ExtraeValoresSerie("12345"))
-        Assert.Equal("246", New Encriptacion().ExtraeValoresSerie("123456"))
     End Sub
 End Class

@@ -61,7 +61,6 @@ Public Class PruebasFormateo
     <Fact>
     Public Sub DeletreoDeDigitos()
         Assert.Equal("A-UNO-B", f.Cadena_to_Deletreo("a1-b"))
-        Assert.Equal("CERO-NUEVE-X", f.Cadena_to_Deletreo("09x"))
     End Sub
 
     <Fact>

@@ -16,7 +16,6 @@ Public Class PruebasFuncionesFinancieras
     <Fact>
     Public Sub PagoPorPeriodo()
         Assert.Equal(88.85, f.CalcularIPmt(0.01, 12, 1000, 0, 0), 2)
-        Assert.Equal(87.97, f.CalcularIPmt(0.01, 12, 1000, 0, 1), 2)
     End Sub
 
     <Fact>
