@@ -8,7 +8,7 @@ Public Class PruebasOperacionDataSet
     Private ReadOnly o As New OperacionDataSet
 
     Private Shared Function Ids(ByVal tabla As IEnumerable) As String
-        Return String.Join(",", tabla.Cast(Of Object).Select(Function(r) CStr(CType(r, Object)("Id"))))
+        Return String.Join(",", tabla.Cast(Of Object).Select(Function(r) CStr(r("Id"))))
     End Function
 
     <Fact>
