@@ -51,7 +51,7 @@ Public Class CargarDDL
 
     Public Function LlenarDDL_Horas(ByVal ElementoLLenar As DropDownList, ByVal bHoraMilitar As Boolean, ByVal bMostra30Minutos As Boolean, ByVal bMostrarTitulo As Boolean, ByVal sIngresarMensaje As Boolean, ByVal sTexto As String) As DropDownList
 
-        Dim iCont As Integer = 1
+        Dim iCont As Integer = If(bHoraMilitar, 0, 1)
         Dim sHoraTexto As String
         Dim sHoraValor As String
         Dim sMostrarMinuto As String
@@ -88,7 +88,7 @@ Public Class CargarDDL
                     End If
                 Else
                     If bMostrarTitulo Then
-                        sTituloHora = " AM"
+                        sTituloHora = If(iCont = 12, " PM", " AM")
                     Else
                         sTituloHora = ""
                     End If
@@ -135,7 +135,7 @@ Public Class CargarDDL
                         End If
                     Else
                         If bMostrarTitulo Then
-                            sTituloHora = " AM"
+                            sTituloHora = If(iCont = 12, " PM", " AM")
                         Else
                             sTituloHora = ""
                         End If

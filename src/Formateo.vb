@@ -128,10 +128,9 @@ Public Class Formateo
           str_NombreMesCorto = "Dic"
       End Select
         
-      ' The string is built day first. Weekday converts it with the current culture, so the
-      ' weekday is right only where dd/MM/yyyy parses as day/month/year. An unparseable value goes
-      ' to the Catch. With the default first day, 1 is Sunday.
-      DiaSemana = Weekday(str_Dia & "/" & str_Mes & "/" & str_Anio)
+      ' The date is built from its numbers, so the weekday does not depend on the culture. An
+      ' impossible date goes to the Catch. With the default first day, 1 is Sunday.
+      DiaSemana = Weekday(New Date(CInt(str_Anio), CInt(str_Mes), CInt(str_Dia)))
 
       Select Case DiaSemana
         Case 1
@@ -437,6 +436,8 @@ Public Class Formateo
         For num_Aux = 0 To num_Ini
           If num_Aux = 0 Then
             str_Salida = arr_Cadena(num_Aux)
+          ElseIf str_Salida = "-" Then
+            str_Salida = str_Salida & arr_Cadena(num_Aux)
           Else
             str_Salida = str_Salida & "," & arr_Cadena(num_Aux)
           End If
@@ -553,8 +554,8 @@ Public Class Formateo
       int_TamFecha = str_Fecha.Length
 
       ' At exactly 10 characters, the fixed positions assume "dd?MM?yyyy". The separators are not
-      ' checked.
-      If int_TamFecha = 10 Then
+      ' checked, but the month must be numeric, so "1/Mar/2024" is rejected.
+      If int_TamFecha = 10 And IsNumeric(Mid(str_Fecha, 4, 2)) Then
         str_Dia = Mid(str_Fecha, 1, 2)
         str_Mes = Mid(str_Fecha, 4, 2)
         str_Ano = Mid(str_Fecha, 7, 4)
@@ -571,7 +572,8 @@ Public Class Formateo
           num_LugarSeparador0 = InStr(1, str_Fecha, "-")
         End If
       
-        If num_LugarSeparador0 <= 0 Then
+        ' The day takes two digits, so the first separator must be the third character.
+        If num_LugarSeparador0 <> 3 Then
           Formato_Fecha_BaseDatos = "Fecha Incorrecta"
           Exit Function
         End If
@@ -750,6 +752,7 @@ Public Class Formateo
 
     Try
       Indice_Cadena = 0
+      Cadena_Salida = ""
 
       ' The loop only counts passes. Indice_Cadena can advance faster, and the Substring exception
       ' is what ends the loop once fewer than three characters remain.
@@ -774,8 +777,6 @@ Public Class Formateo
               ' Together with the increment below, this skips all three marker characters.
               Indice_Cadena = Indice_Cadena + 2
               acciones = 1
-            Else
-              Cadena_Salida = Cadena_Salida & " "
             End If
             Cadena_Salida = Cadena_Salida & " "
           Else
@@ -792,23 +793,18 @@ Public Class Formateo
         Indice_Cadena = Indice_Cadena + 1
 
       Next 'Letra_Temp
-      ' The last two characters are written here only when no "@@|" marker was met. Input shorter
-      ' than two characters throws here and returns the exception message.
-      If acciones = 0 Then
-        Letra = str_Cadena.Substring(Indice_Cadena, 1)
-        Letra_Sig = str_Cadena.Substring(Indice_Cadena + 1, 1)
+      ' The characters left after the last full step, none to two, follow the same rules.
+      For Each Letra In str_Cadena.Substring(Indice_Cadena)
         If Letra = "@" Then
           Cadena_Salida = Cadena_Salida & " "
+        ElseIf Asc(Letra) = 10 Or Asc(Letra) = 13 Then
+          If bl_IsHTML = True Then
+            Cadena_Salida = Cadena_Salida & "<br>"
+          End If
         Else
           Cadena_Salida = Cadena_Salida & Letra
         End If
-        If Letra_Sig = "@" Then
-          Cadena_Salida = Cadena_Salida & " "
-        Else
-          Cadena_Salida = Cadena_Salida & Letra_Sig
-        End If
-      ElseIf acciones = 1 Then
-      End If
+      Next
 
       Formatea_FichaHistorica = Cadena_Salida
       Exit Function
@@ -868,8 +864,10 @@ Public Class Formateo
     Dim Temporal As String
     Dim str_NumDecimal As String
     
-    ' This line is outside the Try, so non-numeric input throws to the caller.
-    Parte_Entera = Int(str_Numero)
+    ' This line is outside the Try, so non-numeric input throws to the caller. Fix cuts toward
+    ' zero, so "-12.345" keeps "-12" and the sign of "-0.5" stays in "-0".
+    Parte_Entera = Fix(str_Numero)
+    If Val(str_Numero) < 0 And Parte_Entera = "0" Then Parte_Entera = "-0"
     
     Try
 
@@ -892,13 +890,13 @@ Public Class Formateo
           z = Parte_Decimal.Length
           
           Dim num_Decimal As Double
-          num_Decimal = Convert.ToDouble(Parte_Decimal)
+          num_Decimal = Val(Parte_Decimal)
           num_Decimal = num_Decimal + 1
           
           ' The decimals carry into the integer part when the increment gains a digit. "1.996"
-          ' with 2 decimals gives 99 + 1 = 100, so the result is "2.00".
+          ' with 2 decimals gives 99 + 1 = 100, so the result is "2.00", and "-1.996" gives "-2.00".
           If Len(CStr(num_Decimal)) = int_Decimales + 1 Then
-            Parte_Entera = Parte_Entera + 1
+            Parte_Entera = Parte_Entera + Math.Sign(Val(str_Numero))
           End If
                      
           Parte_Decimal = Right(num_Decimal, int_Decimales)
@@ -939,68 +937,74 @@ Public Class Formateo
     ' always lower case. Empty or blank input is returned unchanged.
     On Error Resume Next
     Dim StrResult As String
+    Dim StrAnterior As String
     If Texto.Trim.Length = 0 Then
       Return Texto
     End If
     StrResult = LCase(Texto)
     StrResult = Replace(StrResult, "[", "[[" & vbNullChar)
     StrResult = Replace(StrResult, "]", "[]]")
-    StrResult = Replace(StrResult, "<", "")
-    StrResult = Replace(StrResult, ">", "")
-    StrResult = Replace(StrResult, "script", "")
-    StrResult = Replace(StrResult, "select", "")
-    StrResult = Replace(StrResult, "table", "")
-    StrResult = Replace(StrResult, "create", "")
-    StrResult = Replace(StrResult, "insert", "")
-    StrResult = Replace(StrResult, "update", "")
-    StrResult = Replace(StrResult, "delete", "")
-    StrResult = Replace(StrResult, "drop", "")
-    StrResult = Replace(StrResult, "exec", "")
-    StrResult = Replace(StrResult, "declare", "")
-    StrResult = Replace(StrResult, "alter", "")
-    StrResult = Replace(StrResult, "union", "")
-    StrResult = Replace(StrResult, "null", "")
-    StrResult = Replace(StrResult, "schema", "")
-    StrResult = Replace(StrResult, "execute", "")
-    StrResult = Replace(StrResult, "SCRIPT", "")
-    StrResult = Replace(StrResult, "SELECT", "")
-    StrResult = Replace(StrResult, "TABLE", "")
-    StrResult = Replace(StrResult, "CREATE", "")
-    StrResult = Replace(StrResult, "INSERT", "")
-    StrResult = Replace(StrResult, "UPDATE", "")
-    StrResult = Replace(StrResult, "DELETE", "")
-    StrResult = Replace(StrResult, "DROP", "")
-    StrResult = Replace(StrResult, "EXEC", "")
-    StrResult = Replace(StrResult, "DECLARE", "")
-    StrResult = Replace(StrResult, "ALTER", "")
-    StrResult = Replace(StrResult, "UNION", "")
-    StrResult = Replace(StrResult, "NULL", "")
-    StrResult = Replace(StrResult, "SCHEMA", "")
-    StrResult = Replace(StrResult, "EXECUTE", "")
-    StrResult = Replace(StrResult, ";", "")
-    StrResult = Replace(StrResult, """", "")
-    ' Must run before NULs are stripped, or the marker would be lost.
-    StrResult = Replace(StrResult, "[[" & vbNullChar, "[[]")
-    StrResult = Replace(StrResult, "'", "")
-    StrResult = Replace(StrResult, "%", "")
-    StrResult = Replace(StrResult, vbCr, "")
-    StrResult = Replace(StrResult, vbLf, "")
-    StrResult = Replace(StrResult, vbNullChar, "")
-    StrResult = Replace(StrResult, "=", "")
-    StrResult = Replace(StrResult, "&", "")
-    StrResult = Replace(StrResult, "$", "")
-    ' Solo algunas probabilidades de ataques.
-    StrResult = Replace(StrResult, "(", "")
-    StrResult = Replace(StrResult, ")", "")
-    StrResult = Replace(StrResult, "\", "")
-    StrResult = Replace(StrResult, ",", "")
-    StrResult = Replace(StrResult, "+", "")
-    ' When Correo is true, "@" and "-" are kept so that e-mail addresses survive. "." is never
-    ' removed.
-    If Not Correo Then
-      StrResult = Replace(StrResult, "@", "")
-      StrResult = Replace(StrResult, "-", "")
-    End If
+    ' Repeats until nothing more is removed, so that the pieces left around a removed word or
+    ' symbol cannot join into a listed word again: "selselectect" and "sel;ect" give "".
+    Do
+      StrAnterior = StrResult
+      StrResult = Replace(StrResult, "<", "")
+      StrResult = Replace(StrResult, ">", "")
+      StrResult = Replace(StrResult, "script", "")
+      StrResult = Replace(StrResult, "select", "")
+      StrResult = Replace(StrResult, "table", "")
+      StrResult = Replace(StrResult, "create", "")
+      StrResult = Replace(StrResult, "insert", "")
+      StrResult = Replace(StrResult, "update", "")
+      StrResult = Replace(StrResult, "delete", "")
+      StrResult = Replace(StrResult, "drop", "")
+      StrResult = Replace(StrResult, "exec", "")
+      StrResult = Replace(StrResult, "declare", "")
+      StrResult = Replace(StrResult, "alter", "")
+      StrResult = Replace(StrResult, "union", "")
+      StrResult = Replace(StrResult, "null", "")
+      StrResult = Replace(StrResult, "schema", "")
+      StrResult = Replace(StrResult, "execute", "")
+      StrResult = Replace(StrResult, "SCRIPT", "")
+      StrResult = Replace(StrResult, "SELECT", "")
+      StrResult = Replace(StrResult, "TABLE", "")
+      StrResult = Replace(StrResult, "CREATE", "")
+      StrResult = Replace(StrResult, "INSERT", "")
+      StrResult = Replace(StrResult, "UPDATE", "")
+      StrResult = Replace(StrResult, "DELETE", "")
+      StrResult = Replace(StrResult, "DROP", "")
+      StrResult = Replace(StrResult, "EXEC", "")
+      StrResult = Replace(StrResult, "DECLARE", "")
+      StrResult = Replace(StrResult, "ALTER", "")
+      StrResult = Replace(StrResult, "UNION", "")
+      StrResult = Replace(StrResult, "NULL", "")
+      StrResult = Replace(StrResult, "SCHEMA", "")
+      StrResult = Replace(StrResult, "EXECUTE", "")
+      StrResult = Replace(StrResult, ";", "")
+      StrResult = Replace(StrResult, """", "")
+      ' Must run before NULs are stripped, or the marker would be lost.
+      StrResult = Replace(StrResult, "[[" & vbNullChar, "[[]")
+      StrResult = Replace(StrResult, "'", "")
+      StrResult = Replace(StrResult, "%", "")
+      StrResult = Replace(StrResult, vbCr, "")
+      StrResult = Replace(StrResult, vbLf, "")
+      StrResult = Replace(StrResult, vbNullChar, "")
+      StrResult = Replace(StrResult, "=", "")
+      StrResult = Replace(StrResult, "&", "")
+      StrResult = Replace(StrResult, "$", "")
+      ' Solo algunas probabilidades de ataques.
+      StrResult = Replace(StrResult, "(", "")
+      StrResult = Replace(StrResult, ")", "")
+      StrResult = Replace(StrResult, "\", "")
+      StrResult = Replace(StrResult, ",", "")
+      StrResult = Replace(StrResult, "+", "")
+      ' When Correo is true, "@" and "-" are kept so that e-mail addresses survive. "." is never
+      ' removed.
+      If Not Correo Then
+        StrResult = Replace(StrResult, "@", "")
+        StrResult = Replace(StrResult, "-", "")
+      End If
+    Loop Until StrResult = StrAnterior
     Return StrResult
   End Function
   

@@ -8,7 +8,6 @@ Public Class FuncionesConObjetos
     Public Function BuscarInformacion(ByVal ds_General As DataSet, ByVal str_Tabla As String, ByVal dg_General As Web.UI.WebControls.DataGrid, ByVal str_ValorBuscar As String, ByVal str_CampoBuscar As String) As String
 
         Dim v_Validaciones As New Validaciones
-        Dim str_StringArray() As String
 
         Dim v_Tabla
         Dim dvw As DataView
@@ -39,18 +38,13 @@ Public Class FuncionesConObjetos
                     'recupero le tipo de campo a buscar
                     str_TipoCampo = CStr(ds_General.Tables(v_Tabla).Columns(str_CampoBuscar).DataType.Name)
                     Select Case str_TipoCampo
-                        Case "Decimal", "Int32"
+                        Case "Decimal", "Int32", "Int16", "Int64", "Double", "Single"
                             If IsNumeric(str_ValorBuscar) = False Then
                                 Return "Debe Ingresar un valor númerico"
                             End If
-                            ' Only the part before the first period is kept, then separators are
-                            ' stripped: "$1,234.50" becomes "1234".
-                            str_StringArray = CType(str_ValorBuscar, String).Split(CChar("."))
-                            If str_StringArray.Length > 0 Then
-                                str_ValorBuscar = str_StringArray(0)
-                            End If
+                            ' The thousands separators and "$" are stripped and the decimals kept:
+                            ' "$1,234.50" becomes "1234.50".
                             str_ValorBuscar = str_ValorBuscar.Replace(",", "")
-                            str_ValorBuscar = str_ValorBuscar.Replace(".", "")
                             str_ValorBuscar = str_ValorBuscar.Replace("$", "")
                             str_ValorBuscar = str_CampoBuscar & " = " & str_ValorBuscar
 
@@ -64,6 +58,10 @@ Public Class FuncionesConObjetos
                                 Return "Debe Ingresar una Fecha Valida"
                             End If
                             str_ValorBuscar = str_CampoBuscar & " = '" & str_ValorBuscar & "'"
+
+                        Case Else
+                            ' Any other type, such as Boolean, is compared with the value as text.
+                            str_ValorBuscar = str_CampoBuscar & " = '" & Replace(str_ValorBuscar, "'", "''") & "'"
 
                     End Select
             End Select

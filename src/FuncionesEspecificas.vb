@@ -235,6 +235,8 @@ Public Class FuncionesEspecificas
         Dim varitera As Integer
         Try
 
+            ' El esquema no puede ir como parámetro: solo se acepta un nombre simple.
+            If Not System.Text.RegularExpressions.Regex.IsMatch(p_Esquema, "^\w+$") Then Throw New ArgumentException("Esquema Invalido")
             varitera = 0
 
 
@@ -242,10 +244,10 @@ Public Class FuncionesEspecificas
                 varitera = varitera + 1
 
                 v_Query = "SELECT Status, Descrip " & _
-                        " FROM " & p_Esquema & ".SUBARCHIVO where COMPAN=" & p_NoComp & " AND USUARIO= '" & Replace(p_Usuario, "'", "''") & "'" & _
-                        " AND EMB_ID=" & p_IdBase
+                        " FROM " & p_Esquema & ".SUBARCHIVO where COMPAN=? AND USUARIO=?" & _
+                        " AND EMB_ID=?"
 
-                ds_Respuesta = objDatos.QuerySeleccion(v_Query)
+                ds_Respuesta = objDatos.QuerySeleccion(v_Query, CDec(p_NoComp), p_Usuario, CDec(p_IdBase))
 
                 If ValidaDatos.ExisteInfoEnDATASET(ds_Respuesta, 0) = True Then
                     str_Resultados(0) = ds_Respuesta.Tables(0).Rows(0).Item("Status")
@@ -253,9 +255,9 @@ Public Class FuncionesEspecificas
 
                     System.Threading.Thread.Sleep(IntervaloTiempo)
 
-                    v_Query = "DELETE " & " FROM " & p_Esquema & ".SUBARCHIVO where COMPAN=" & p_NoComp & " AND USUARIO= '" & Replace(p_Usuario, "'", "''") & "'" & _
-                        " AND EMB_ID=" & p_IdBase
-                    v_Query = objDatos.QueryActualizacion(v_Query)
+                    v_Query = "DELETE " & " FROM " & p_Esquema & ".SUBARCHIVO where COMPAN=? AND USUARIO=?" & _
+                        " AND EMB_ID=?"
+                    v_Query = objDatos.QueryActualizacion(v_Query, CDec(p_NoComp), p_Usuario, CDec(p_IdBase))
                     Exit While
                 Else
                     System.Threading.Thread.Sleep(IntervaloTiempo)
@@ -288,9 +290,11 @@ Public Class FuncionesEspecificas
 
         Try
 
+            ' El esquema no puede ir como parámetro: solo se acepta un nombre simple.
+            If Not System.Text.RegularExpressions.Regex.IsMatch(p_Esquema, "^\w+$") Then Throw New ArgumentException("Esquema Invalido")
             v_Query = "SELECT * " & " FROM " & p_Esquema & ".PAGEPROY " & _
-                " where PAGENUMCOM=" & p_NoComp & " AND PAGEVALOR= " & Valor & " AND PAGESTS=1"
-            ds_Respuesta = objDatos.QuerySeleccion(v_Query)
+                " where PAGENUMCOM=? AND PAGEVALOR=? AND PAGESTS=1"
+            ds_Respuesta = objDatos.QuerySeleccion(v_Query, CDec(p_NoComp), CDec(Valor))
 
             If ValidaDatos.ExisteInfoEnDATASET(ds_Respuesta, 0) = True Then
                 Return Trim(ds_Respuesta.Tables(0).Rows(0).Item("PAGEDIRECC"))

@@ -132,9 +132,9 @@ Public Class OperacionDataSet
                 ' source table's DefaultView.
                 dv_VistaOrdenada.Sort = str_IdNomCampo
                 For Each dr_FilaFiltro In dv_VistaOrdenada
-                    ' The value is compared as text. A NULL field cannot become a String and
-                    ' throws.
-                    MiValorActual = dr_FilaFiltro.Item(str_IdNomCampo)
+                    ' The value is compared as text. A NULL field gives "", so the NULL rows,
+                    ' sorted first, are kept as one group.
+                    MiValorActual = dr_FilaFiltro.Item(str_IdNomCampo).ToString
                     If MiValorAnterior Is Nothing OrElse MiValorAnterior <> MiValorActual Then
                         MiValorAnterior = MiValorActual
                         dt_TablaGeneral.ImportRow(dr_FilaFiltro.Row)
@@ -213,7 +213,7 @@ Public Class OperacionDataSet
         MiOrdenActual = CampoAOrdenar
 
         'Ordenar en la dirección indicada
-        dv_OrdenadaCambiada.Sort = MiOrdenActual & " " & Orden
+        If MiOrdenActual <> "" Then dv_OrdenadaCambiada.Sort = MiOrdenActual & " " & Orden
 
         If MiOrdenActual IsNot Nothing AndAlso MiOrdenActual.ToString <> "" Then
             ' This is the same DefaultView instance, so the Sort set here replaces the one set
@@ -245,7 +245,8 @@ Public Class OperacionDataSet
         ' The upper bound is computed once. Exit For is therefore needed, because after a
         ' Remove the later indexes shift and the last one would run past the end.
         For count = 0 To ds_General.Tables.Item(objNumero).Rows.Count - 1
-            If ds_General.Tables.Item(objNumero).Rows(count).Item(Campo_En_DataSet) = Informacion_Busqueda Then
+            ' A NULL value is no match; comparing it would throw.
+            If Not ds_General.Tables.Item(objNumero).Rows(count).IsNull(Campo_En_DataSet) AndAlso ds_General.Tables.Item(objNumero).Rows(count).Item(Campo_En_DataSet) = Informacion_Busqueda Then
                 ' Only the first matching row is removed. Remove drops it outright, so an
                 ' adapter Update will not delete it from the database.
                 ds_General.Tables(objNumero).Rows.Remove(ds_General.Tables(objNumero).Rows(count))

@@ -8,16 +8,16 @@ Public Class Operaciones_SQL
     ''' como parámetro, y llena un DataSet para regresarlo
     Public Function TraeDataSetSQL(ByVal strSQL As String, ByVal strCadenaConexion As String) As DataSet
 
-        ' Fill opens a closed connection by itself and closes it again, so a failed Open in
-        ' AbrirConexionSql shows up only when Fill runs, and it lands in the Catch below.
+        ' A failed Open in AbrirConexionSql lands in the Catch below, and the Finally closes the
+        ' connection on every path.
         Dim dtAdapter As SqlDataAdapter
         Dim oCmd As New SqlCommand
         Dim oDs As New DataSet, oConSql As SqlConnection
         Dim OValidaciones As New Validaciones
 
-        'Se abre la coneción y se llena el dataset
-        oConSql = AbrirConexionSql(strCadenaConexion)
         Try
+            'Se abre la coneción y se llena el dataset
+            oConSql = AbrirConexionSql(strCadenaConexion)
             'Asigna la sentencia SQL
             Dim sparam As String = strSQL
             'Llena el oCmd con la información del sparam y la conexión sql
@@ -34,6 +34,8 @@ Public Class Operaciones_SQL
             ' Failures never raise an exception to the caller. They return a data set built
             ' with the flag "0" and the exception message, so callers must check the flag.
             Return OValidaciones.CreaDataSetError("0", ex.Message.ToString)
+        Finally
+            If oConSql IsNot Nothing Then oConSql.Close()
         End Try
 
     End Function
@@ -47,8 +49,7 @@ Public Class Operaciones_SQL
         Dim OValidaciones As New Validaciones
 
         Try
-            ' ExecuteScalar needs an open connection. If Open failed here, the error reported
-            ' comes from the command rather than from the Open call.
+            ' ExecuteScalar needs an open connection. If Open fails here, its own error is reported.
             oConSql = AbrirConexionSql(strCadenaConexion)
             oCmd = New SqlCommand(strSQL, oConSql)
 
@@ -60,6 +61,8 @@ Public Class Operaciones_SQL
             Return OValidaciones.CreaDataSetError("1", iScalar.ToString)
         Catch ex As Exception
             Return OValidaciones.CreaDataSetError("0", ex.Message)
+        Finally
+            oConSql.Close()
         End Try
 
     End Function
@@ -68,10 +71,10 @@ Public Class Operaciones_SQL
     Private Function AbrirConexionSql(ByVal sCadenaConexion As String) As SqlConnection
         Dim oConSql As New SqlConnection(sCadenaConexion)
         Try
-            ' Open errors are swallowed, so the caller may get back an unopened connection.
             oConSql.Open()
         Catch ex As Exception
-
+            ' The caller gets the Open error itself, not an unopened connection.
+            Throw
         End Try
         Return oConSql
     End Function

@@ -1,5 +1,6 @@
 Public Class Sqls_SIA
-    Public Function QueryActualizacion(ByVal Query As String)
+    ' Los valores de la sentencia van en Parametros, en el orden de sus signos "?".
+    Public Function QueryActualizacion(ByVal Query As String, ByVal ParamArray Parametros() As Object)
         Dim MyDataSet As New DataSet
         Dim SqlQueryCliente As New MyClsConnection.DBcomponent.DBClassConex
 
@@ -10,11 +11,17 @@ Public Class Sqls_SIA
         varQueryInDB = Query
         Conn.Open()
         Cmd = New OleDb.OleDbCommand(varQueryInDB, Conn)
-        Cmd.ExecuteNonQuery()
-        Conn.Close()
+        For Each Parametro As Object In Parametros
+            Cmd.Parameters.AddWithValue("?", Parametro)
+        Next
+        Try
+            Cmd.ExecuteNonQuery()
+        Finally
+            Conn.Close()
+        End Try
 
     End Function
-    Public Function QuerySeleccion(ByVal dm_str_SqlQuery As String) As DataSet
+    Public Function QuerySeleccion(ByVal dm_str_SqlQuery As String, ByVal ParamArray Parametros() As Object) As DataSet
         Dim MyDataSet As New DataSet("MiDataSet")
         Dim SqlQueryCliente As New MyClsConnection.DBcomponent.DBClassConex
 
@@ -24,6 +31,9 @@ Public Class Sqls_SIA
         MyDataAdapter = New OleDb.OleDbDataAdapter()
 
         MyDataAdapter = New OleDb.OleDbDataAdapter(dm_str_SqlQuery, Conn)
+        For Each Parametro As Object In Parametros
+            MyDataAdapter.SelectCommand.Parameters.AddWithValue("?", Parametro)
+        Next
 
         MyDataAdapter.Fill(MyDataSet, "DataSet")
 

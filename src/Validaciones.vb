@@ -9,7 +9,7 @@ Public Class Validaciones
     Public Function ExisteInfoEnDATASET(ByVal ds_Informacion As DataSet, ByVal int_NoTabla As Object) As Boolean
         If IsNumeric(int_NoTabla) Then int_NoTabla = CInt(int_NoTabla)
         If Not ds_Informacion Is Nothing Then
-            If ds_Informacion.Tables.Count > 0 Then
+            If ds_Informacion.Tables.Count > If(IsNumeric(int_NoTabla), int_NoTabla, 0) Then
                 If Not ds_Informacion.Tables(int_NoTabla) Is Nothing Then
                     If ds_Informacion.Tables(int_NoTabla).Rows.Count > 0 Then
                         Return True
@@ -82,7 +82,7 @@ Public Class Validaciones
                     End If
                 Case 2 'Verifica que Cantidad sea diferente de CERO
                     If bl_ValidaCero Then
-                        If str_Cantidad = "0" Then
+                        If IsNumeric(str_Cantidad) AndAlso CDbl(str_Cantidad) = 0 Then
                             str_Estado(0) = "-1" : str_Estado(1) = "Cantidad CERO Invalida"
                             int_Paso = 0
                         Else
@@ -145,7 +145,7 @@ Public Class Validaciones
     Public Function Valida_Existencia_Errores(ByVal Ds_Informacion As DataSet, ByVal int_NoTabla As Integer) As String
         ' este proceso valida si fue cancelado desde la BD
         If ExisteInfoEnDATASET(Ds_Informacion, int_NoTabla) Then
-            If VerificaExistenciaCampo(Ds_Informacion, "0", "DSCANCELADO") Then
+            If VerificaExistenciaCampo(Ds_Informacion, int_NoTabla, "DSCANCELADO") Then
                 If Val(Ds_Informacion.Tables(int_NoTabla).Rows(0).Item("DSCANCELADO")) <> 1 Then
                     Return "ERROR: " & Ds_Informacion.Tables(int_NoTabla).Rows(0).Item("DSDESCERROR")
                 End If
@@ -163,7 +163,7 @@ Public Class Validaciones
             'Agrega el campo si es que el Procedimiento Almacenado no existe.
             If Not Validar.VerificaExistenciaCampo(MyDataSet, "0", "DsCancelado") Then
                 If Not Validar.VerificaExistenciaCampo(MyDataSet, "0", "DSCANCELADO") Then
-                    MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
+                    If Not MyDataSet.Tables(0).Columns.Contains("DsCancelado") Then MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
                     MyDataSet.Tables(0).Rows(0).Item("DsCancelado") = "1"
                 End If
             End If
@@ -173,7 +173,7 @@ Public Class Validaciones
             Else
                 If MyDataSet.Tables.Count = 0 Then
                     Return CreaCampoError()
-                Else
+                ElseIf Not MyDataSet.Tables(0).Columns.Contains("DsCancelado") Then
                     MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
                 End If
             End If
@@ -231,11 +231,11 @@ Public Class Validaciones
                     Select Case str_ColumnDataType
 
 
-                        Case "Decimal", "Int32", "Double", "Single", "Float"
+                        Case "Decimal", "Int32", "Double", "Single", "Float", "Byte"
                             dr_Row.Item(dc_Columnas.ColumnName) = 0
 
                             'Campos de Texto
-                        Case "String", "Char", "nVarChar", "Memo", "Short", "Byte"
+                        Case "String", "Char", "nVarChar", "Memo", "Short"
                             dr_Row.Item(dc_Columnas.ColumnName) = " "
 
                         Case "DateTime"
@@ -268,7 +268,7 @@ Public Class Validaciones
         End If
 
         For iIndex = 1 To ds_General.Tables(varTablas).Rows.Count
-            If ds_General.Tables(varTablas).Rows(iIndex - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then
+            If Not ds_General.Tables(varTablas).Rows(iIndex - 1).IsNull(Campo_En_DataSet) AndAlso ds_General.Tables(varTablas).Rows(iIndex - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then
                 Return True
             End If
         Next
@@ -290,7 +290,7 @@ Public Class Validaciones
             End If
 
             For iIndex = 1 To ds_General.Tables(varTablas).Rows.Count
-                If ds_General.Tables(varTablas).Rows(iIndex - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then
+                If Not ds_General.Tables(varTablas).Rows(iIndex - 1).IsNull(CampoBusqueda_En_DataSet) AndAlso ds_General.Tables(varTablas).Rows(iIndex - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then
                     Return ds_General.Tables(varTablas).Rows(iIndex - 1).Item(CampoInformacion_En_DataSet)
                 End If
             Next
@@ -416,7 +416,7 @@ Public Class Validaciones
                 Return sError
             End Try
             If Not PermitirIgualdad Then
-                If sFechaIni = sFechaFin Then
+                If dtFechaIni = dtFechaFin Then
                     sError(0) = "-3" : sError(1) = "Fecha iguales "
                     Return sError
                 Else
@@ -478,7 +478,7 @@ Public Class Validaciones
             End Try
 
             If Not PermitirIgualdad Then
-                If sHoraIni = sHoraFin Then
+                If dtHoraIni = dtHoraFin Then
                     sError(0) = "-3" : sError(1) = "Horas iguales "
                     Return sError
                 Else

@@ -35,6 +35,12 @@ Public Class PruebasFormateo
     End Sub
 
     <Fact>
+    Public Sub FechaLegibleEnCulturaDeMesPrimero()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Assert.Equal("Viernes, 15/Marzo/2024", f.FormatoFecha("20240315", 3))
+    End Sub
+
+    <Fact>
     Public Sub PorcentajeConMilesYDecimales()
         Assert.Equal("1,234,567.89 %", f.FormatoPorcentaje("1234567.891", True, 2))
         Assert.Equal("-123,456 %", f.FormatoPorcentaje("-123456", False, 2))
@@ -56,6 +62,7 @@ Public Class PruebasFormateo
         Assert.Equal("1,234,567", f.FormatoCantidad("1234567.89"))
         Assert.Equal("123,456", f.FormatoCantidad("123456"))
         Assert.Equal("12", f.FormatoCantidad("12"))
+        Assert.Equal("-123,456", f.FormatoCantidad("-123456"))
     End Sub
 
     <Fact>
@@ -71,6 +78,8 @@ Public Class PruebasFormateo
         Assert.Equal("Fecha Incorrecta", f.Formato_Fecha_BaseDatos("15/March/2024"))
         Assert.Equal("Fecha Incorrecta", f.Formato_Fecha_BaseDatos("15 de marzo 2024"))
         Assert.Equal("Fecha Incorrecta", f.Formato_Fecha_BaseDatos("1/3/24"))
+        Assert.Equal("Fecha Incorrecta", f.Formato_Fecha_BaseDatos("1/Marzo/2024"))
+        Assert.Equal("Fecha Incorrecta", f.Formato_Fecha_BaseDatos("1/Mar/2024"))
     End Sub
 
     <Fact>
@@ -92,6 +101,9 @@ Public Class PruebasFormateo
         Assert.Equal("Hola Mundo", f.Formatea_FichaHistorica("Hola@Mundo", False))
         Assert.Equal("Alta@ Baja<br><br>Ok@ ", f.Formatea_FichaHistorica("Alta@@|Baja" & vbCrLf & "Ok@@|", True))
         Assert.Equal("Alta@ BajaOk@ ", f.Formatea_FichaHistorica("Alta@@|Baja" & vbCrLf & "Ok@@|", False))
+        Assert.Equal("a@ b<br>c", f.Formatea_FichaHistorica("a@@|b" & vbLf & "c", True))
+        Assert.Equal("", f.Formatea_FichaHistorica("", False))
+        Assert.Equal("x", f.Formatea_FichaHistorica("x", False))
     End Sub
 
     <Fact>
@@ -107,6 +119,8 @@ Public Class PruebasFormateo
         Assert.Equal("1.01", f.Redondea_Cantidad("1.005", 2))
         Assert.Equal("12.00", f.Redondea_Cantidad("12", 2))
         Assert.Equal("12.50", f.Redondea_Cantidad("12.5", 2))
+        Assert.Equal("-12.35", f.Redondea_Cantidad("-12.345", 2))
+        Assert.Equal("13.", f.Redondea_Cantidad("12.6", 0))
         Assert.ThrowsAny(Of Exception)(Function() f.Redondea_Cantidad("doce", 2))
     End Sub
 
@@ -117,5 +131,6 @@ Public Class PruebasFormateo
         Assert.Equal("anacorreomx.com", f.EliminaSimbolosSQL("Ana@Correo-MX.com", False))
         Assert.Equal("[[]a[]]", f.EliminaSimbolosSQL("[a]", False))
         Assert.Equal("  ", f.EliminaSimbolosSQL("  ", False))
+        Assert.Equal(" ", f.EliminaSimbolosSQL("selselectect dr;op", False))
     End Sub
 End Class

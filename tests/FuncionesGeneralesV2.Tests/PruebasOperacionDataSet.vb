@@ -8,7 +8,7 @@ Public Class PruebasOperacionDataSet
     Private ReadOnly o As New OperacionDataSet
 
     Private Shared Function Ids(ByVal tabla As IEnumerable) As String
-        Return String.Join(",", tabla.Cast(Of Object).Select(Function(r) CStr(r("Id"))))
+        Return String.Join(",", tabla.Cast(Of Object).Select(Function(r) r("Id").ToString))
     End Function
 
     <Fact>
@@ -31,9 +31,12 @@ Public Class PruebasOperacionDataSet
 
     <Fact>
     Public Sub SinRepetidos()
-        Dim ds As DataSet = o.FiltradoNoRepetidosEnDataSet(Clientes(), "Clientes", "Id")
-        Assert.Equal("1,2,3", Ids(ds.Tables(0).Rows))
-        Assert.Equal("Ana", ds.Tables(0).Rows(2)("Nombre"))
+        Dim dsNulos As DataSet = Clientes()
+        dsNulos.Tables(0).Rows.Add(DBNull.Value, "Nulo")
+        dsNulos.Tables(0).Rows.Add(DBNull.Value, "Otro")
+        Dim ds As DataSet = o.FiltradoNoRepetidosEnDataSet(dsNulos, "Clientes", "Id")
+        Assert.Equal(",1,2,3", Ids(ds.Tables(0).Rows))
+        Assert.Equal("Ana", ds.Tables(0).Rows(3)("Nombre"))
     End Sub
 
     <Fact>
@@ -51,9 +54,11 @@ Public Class PruebasOperacionDataSet
 
     <Fact>
     Public Sub RenglonEliminado()
-        Dim ds As DataSet = o.EliminarElementoEnDataSet(Clientes(), "Clientes", "Id", "3")
-        Assert.Equal("1,3,2", Ids(ds.Tables(0).Rows))
-        Assert.Equal("Mariana", ds.Tables(0).Rows(1)("Nombre"))
+        Dim ds As DataSet = Clientes()
+        ds.Tables(0).Rows.InsertAt(ds.Tables(0).NewRow(), 0)
+        ds = o.EliminarElementoEnDataSet(ds, "Clientes", "Id", "3")
+        Assert.Equal(",1,3,2", Ids(ds.Tables(0).Rows))
+        Assert.Equal("Mariana", ds.Tables(0).Rows(2)("Nombre"))
         Assert.Equal(4, o.EliminarElementoEnDataSet(Clientes(), "0", "Id", "9").Tables(0).Rows.Count)
     End Sub
 End Class

@@ -15,6 +15,7 @@ Public Class PruebasValidaciones
         Assert.False(v.ExisteInfoEnDATASET(ds, "NoExiste"))
         Assert.False(v.ExisteInfoEnDATASET(Nothing, 0))
         Assert.False(v.ExisteInfoEnDATASET(New DataSet, 0))
+        Assert.False(v.ExisteInfoEnDATASET(ds, 2))
         Assert.True(v.VerificaExistenciaCampo(ds, "Clientes", "Nombre"))
         Assert.True(v.VerificaExistenciaCampo(ds, "1", "V"))
         Assert.False(v.VerificaExistenciaCampo(ds, "0", "Correo"))
@@ -26,6 +27,7 @@ Public Class PruebasValidaciones
     <InlineData("12", "1", "--")>
     <InlineData("", "-1", "Debe Existir Cantidad")>
     <InlineData("0", "-1", "Cantidad CERO Invalida")>
+    <InlineData("0.00", "-1", "Cantidad CERO Invalida")>
     <InlineData("12a", "-1", "Cantidad Invalida")>
     <InlineData("-5", "-1", "Cantidades Negativas Invalidas")>
     <InlineData("5-", "-1", "Cantidades Negativas Invalidas")>
@@ -46,6 +48,10 @@ Public Class PruebasValidaciones
         Assert.Equal("@", v.Valida_Existencia_Errores(v.CreaDataSetError("1", "--"), 0))
         Assert.Equal("@", v.Valida_Existencia_Errores(New DataSet, 0))
         Assert.Equal("Operación NO Existosa. Sw no contiene Campo de Error (DSCANCELADO)", v.Valida_Existencia_Errores(Clientes(), 0))
+        Dim ds As DataSet = Clientes()
+        ds.Tables.Remove("Otra")
+        ds.Tables.Add(v.CreaDataSetError("0", "Falla").Tables(0).Copy())
+        Assert.Equal("ERROR: Falla", v.Valida_Existencia_Errores(ds, 1))
     End Sub
 
     <Fact>
@@ -61,6 +67,12 @@ Public Class PruebasValidaciones
         Dim dsVacio As New DataSet
         dsVacio.Tables.Add("Vacia")
         Assert.True(v.VerificaExistenciaCampoError(dsVacio).Tables(0).Columns.Contains("DsCancelado"))
+        ' Una tabla que ya trae el campo, sin renglones o con el valor nulo.
+        Dim dsConCampo As DataSet = v.CreaDataSetError("1", "--")
+        dsConCampo.Tables(0).Rows.Clear()
+        Assert.Equal(2, v.VerificaExistenciaCampoError(dsConCampo).Tables(0).Columns.Count)
+        dsConCampo.Tables(0).Rows.Add(DBNull.Value, "--")
+        Assert.Equal("1", v.VerificaExistenciaCampoError(dsConCampo).Tables(0).Rows(0)("DsCancelado"))
     End Sub
 
     <Fact>
@@ -71,17 +83,20 @@ Public Class PruebasValidaciones
         t.Columns.Add("Texto", GetType(String))
         t.Columns.Add("Fecha", GetType(Date))
         t.Columns.Add("Bandera", GetType(Boolean))
-        t.Rows.Add(DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value)
+        t.Columns.Add("Octeto", GetType(Byte))
+        t.Rows.Add(DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value)
         Dim fila As DataRow = v.Eliminar_Nulos_En_Dataset(ds, "T").Tables(0).Rows(0)
         Assert.Equal(0, fila("Entero"))
         Assert.Equal(" ", fila("Texto"))
         Assert.Equal(#1/1/1900#, fila("Fecha"))
         Assert.Equal(False, fila("Bandera"))
+        Assert.Equal(CByte(0), fila("Octeto"))
     End Sub
 
     <Fact>
     Public Sub ValorEnUnDataSet()
         Dim ds As DataSet = Clientes()
+        ds.Tables(0).Rows.InsertAt(ds.Tables(0).NewRow(), 0)
         Assert.True(v.ExisteElementoEnDataSet(ds, "0", "Nombre", "Luis"))
         Assert.False(v.ExisteElementoEnDataSet(ds, "Otra", "K", "zz"))
         Assert.Equal("Ana", v.RetornaValorEnDataSet(ds, "Clientes", "Id", "3", "Nombre"))
