@@ -278,7 +278,7 @@ Public Class Encriptacion
     Public Function Encripta_Medio(ByVal txt_Informacion As String, ByVal int_Accion As Integer, ByVal ResultadoNumerico As Boolean) As String
 
         Dim var_NumAleatorio As Integer
-        Dim VIETNARebaño As String
+        Dim sReg As String
 
         If txt_Informacion.Length = 0 Then Return ""
 
@@ -286,8 +286,8 @@ Public Class Encriptacion
             var_NumAleatorio = NumeroAleatorio()
             Return Encripta(ArmaCadenaParaEncriptado(txt_Informacion), var_NumAleatorio, ResultadoNumerico)
         Else
-            VIETNARebaño = DesEncripta(txt_Informacion, ResultadoNumerico)
-            Return ArmaCadenaParaDesEncriptado(VIETNARebaño)
+            sReg = DesEncripta(txt_Informacion, ResultadoNumerico)
+            Return ArmaCadenaParaDesEncriptado(sReg)
         End If
 
     End Function
