@@ -69,9 +69,6 @@ Public Class Formateo
     Dim str_NombreMes As String
     Dim str_NombreMesCorto As String
     Dim str_Salida As String
-    Dim num_Daux As String
-    Dim num_Maux As String
-    Dim num_Aaux As String
     Dim DiaSemana As Integer
     
     ' Used only by format 5.
@@ -545,7 +542,6 @@ Public Class Formateo
     Dim str_Dia As String
     Dim str_Mes As String
     Dim str_Ano As String
-    Dim str_DiaaPasar As String
     Dim num_LugarSeparador0 As Integer
     Dim num_LugarSeparador1 As Integer
     
@@ -861,8 +857,6 @@ Public Class Formateo
     Dim z As Integer
     Dim Parte_Entera As String
     Dim Parte_Decimal As String
-    Dim Temporal As String
-    Dim str_NumDecimal As String
     
     ' This line is outside the Try, so non-numeric input throws to the caller. Fix cuts toward
     ' zero, so "-12.345" keeps "-12" and the sign of "-0.5" stays in "-0".

@@ -45,7 +45,7 @@ Public Class Operaciones_SQL
     Public Function EjecutaQuerySQL(ByVal strSQL As String, ByVal strCadenaConexion As String) As DataSet
 
         Dim oConSql As New SqlConnection, oCmd As New SqlCommand
-        Dim oDs As New DataSet, iScalar As Integer = 0
+        Dim iScalar As Integer = 0
         Dim OValidaciones As New Validaciones
 
         Try

@@ -1,12 +1,10 @@
 Public Class Sqls_SIA
     ' Los valores de la sentencia van en Parametros, en el orden de sus signos "?".
     Public Function QueryActualizacion(ByVal Query As String, ByVal ParamArray Parametros() As Object)
-        Dim MyDataSet As New DataSet
         Dim SqlQueryCliente As New MyClsConnection.DBcomponent.DBClassConex
 
         Dim Conn As New OleDb.OleDbConnection(SqlQueryCliente.GetConexEvtato)
         Dim Cmd As OleDb.OleDbCommand
-        Dim MyDataAdapter As OleDb.OleDbDataAdapter
         Dim varQueryInDB As String
         varQueryInDB = Query
         Conn.Open()

@@ -201,7 +201,6 @@ Public Class Validaciones
     End Function
 
     Private Function CreaCampoError() As DataSet
-        Dim MyDataRow As DataRow
         Dim MyDataSet As New DataSet
         Dim MyDataTable As New DataTable()
 
