@@ -67,16 +67,14 @@ Public Class EncriptacionURLWEB
 
     Private Function ExtraeValoresSerie(ByVal NumeroSerie As String) As String
 
-        Dim Invertido As String
         Dim ValorInvertido As String
         Dim ValorDigito As Long
         Dim Indice As Integer
 
-        Invertido = NumeroSerie
         ValorInvertido = ""
 
-        For Indice = Len(Invertido) To 1 Step -2
-            ValorDigito = ExtraeDigito(Val(Mid(Invertido, Indice, 1)))
+        For Indice = Len(NumeroSerie) To 1 Step -2
+            ValorDigito = ExtraeDigito(Val(Mid(NumeroSerie, Indice, 1)))
             ValorInvertido = Trim(Str(ValorDigito)) & ValorInvertido
         Next
 
@@ -90,16 +88,13 @@ Public Class EncriptacionURLWEB
         Dim DigitoLL As Long
         Dim ValorLL As Long
         Dim ResultLL As Long
-        Dim Invertido As String
-
-        Invertido = Informacion
 
         DigitoLL = ExtraeDigito(Aleatorio)
 
         ValorLL = DigitoLL
         Encriptado = ""
-        For Indice = Len(Invertido) To 1 Step -3
-            ResultLL = Val(Mid(Invertido, Indice - 2, 3)) + ValorLL
+        For Indice = Len(Informacion) To 1 Step -3
+            ResultLL = Val(Mid(Informacion, Indice - 2, 3)) + ValorLL
             Encriptado = Format(ResultLL, "000") + Encriptado
             ValorLL = ExtraeDigito(ResultLL)
         Next
@@ -127,7 +122,6 @@ Public Class EncriptacionURLWEB
 
     Private Function DesEncripta(ByVal Informacion As String) As String
         Dim Aleatorio As Long
-        Dim Invertido As String
         Dim Indice As Integer
         Dim TamCadena As Integer
         Dim ValorLL As Long, ValorLLTMP As Long
@@ -157,21 +151,20 @@ Public Class EncriptacionURLWEB
         TamCadena = Len(Informacion)
         Aleatorio = Val(Mid(Informacion, TamCadena - 2, 3))
 
-        Invertido = Informacion
         DigitoLL = ExtraeDigito(Aleatorio)
         ValorLL = DigitoLL
         Desencriptado = ""
 
-        For Indice = Len(Invertido) - 3 To 1 Step -3
+        For Indice = Len(Informacion) - 3 To 1 Step -3
 
             If Indice < 3 Then
                 DesEncripta = "123"
                 Exit For
             End If
 
-            ValorLLTMP = Val(Mid(Invertido, Indice - 2, 3)) - ValorLL
+            ValorLLTMP = Val(Mid(Informacion, Indice - 2, 3)) - ValorLL
             Desencriptado = Format(ValorLLTMP, "000") + Desencriptado
-            ValorLL = ExtraeDigito(Val(Mid(Invertido, Indice - 2, 3)))
+            ValorLL = ExtraeDigito(Val(Mid(Informacion, Indice - 2, 3)))
 
         Next
 
@@ -249,7 +242,6 @@ Public Class Encriptacion
 
         Dim int_Columna As Integer
         Dim str_Msg As String
-        Dim strInf As String
 
         Try
 
@@ -263,9 +255,8 @@ Public Class Encriptacion
                 End If
 
             Next
-            strInf = str_Msg
 
-            Return strInf
+            Return str_Msg
 
         Catch ex As Exception
 
@@ -338,15 +329,13 @@ Public Class Encriptacion
     End Function
 
     Public Function ExtraeValoresSerie(ByVal NumeroSerie As String) As String
-        Dim Invertido As String
         Dim ValorInvertido As String
         Dim ValorDigito As Long
         Dim Indice As Integer
 
-        Invertido = NumeroSerie
         ValorInvertido = ""
-        For Indice = Len(Invertido) To 1 Step -2
-            ValorDigito = ExtraeDigito(Val(Mid(Invertido, Indice, 1)))
+        For Indice = Len(NumeroSerie) To 1 Step -2
+            ValorDigito = ExtraeDigito(Val(Mid(NumeroSerie, Indice, 1)))
             ValorInvertido = Trim(Str(ValorDigito)) + ValorInvertido
         Next
         Return ValorInvertido
@@ -358,16 +347,13 @@ Public Class Encriptacion
         Dim DigitoLL As Long
         Dim ValorLL As Long
         Dim ResultLL As Long
-        Dim Invertido As String
-
-        Invertido = Información
 
         DigitoLL = ExtraeDigito(Aleatorio)
 
         ValorLL = DigitoLL
         Encriptado = ""
-        For Indice = Len(Invertido) To 1 Step -3
-            ResultLL = Val(Mid(Invertido, Indice - 2, 3)) + ValorLL
+        For Indice = Len(Información) To 1 Step -3
+            ResultLL = Val(Mid(Información, Indice - 2, 3)) + ValorLL
             Encriptado = Format(ResultLL, "000") + Encriptado
             ValorLL = ExtraeDigito(ResultLL)
         Next
@@ -386,7 +372,6 @@ Public Class Encriptacion
 
     Private Function DesEncripta(ByVal Informacion As String, ByVal ResultadoNumerico As Boolean) As String
         Dim Aleatorio As Long
-        Dim Invertido As String
         Dim Indice As Integer
         Dim TamCadena As Integer
         Dim ValorLL As Long, ValorLLTMP As Long
@@ -407,21 +392,20 @@ Public Class Encriptacion
         Aleatorio = Val(Mid(Informacion, TamCadena - 2, 3))
 
 
-        Invertido = Informacion
         DigitoLL = ExtraeDigito(Aleatorio)
         ValorLL = DigitoLL
         Desencriptado = ""
 
-        For Indice = Len(Invertido) - 3 To 1 Step -3
+        For Indice = Len(Informacion) - 3 To 1 Step -3
 
             If Indice < 3 Then
                 DesEncripta = "123"
                 Exit For
             End If
 
-            ValorLLTMP = Val(Mid(Invertido, Indice - 2, 3)) - ValorLL
+            ValorLLTMP = Val(Mid(Informacion, Indice - 2, 3)) - ValorLL
             Desencriptado = Format(ValorLLTMP, "000") + Desencriptado
-            ValorLL = ExtraeDigito(Val(Mid(Invertido, Indice - 2, 3)))
+            ValorLL = ExtraeDigito(Val(Mid(Informacion, Indice - 2, 3)))
 
         Next
 
