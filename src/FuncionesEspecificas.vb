@@ -322,10 +322,8 @@ Public Class FuncionesEspecificas
             Do Until strLinea Is Nothing
                 If strLinea = Parametro Then
                     strLinea = SR.ReadLine()
-                    Dim Temp As String
-                    Temp = strLinea
                     SR.Close()
-                    Return Temp
+                    Return strLinea
                 End If
                 ' *** LEEMOS LA SIGUIENTE LINEA DEL FICHERO 
                 strLinea = SR.ReadLine()

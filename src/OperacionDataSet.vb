@@ -37,7 +37,7 @@ Public Class OperacionDataSet
         Dim DvFiltrado As DataView
         Dim DrFilaFiltro As DataRowView
         ' Object lets Tables.Item pick the index or the name lookup at run time.
-        Dim MIObjNumero As Object = New Object
+        Dim MIObjNumero As Object
         Dim OValidaciones As New Validaciones
 
         Try

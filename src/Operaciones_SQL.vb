@@ -18,10 +18,8 @@ Public Class Operaciones_SQL
         Try
             'Se abre la coneción y se llena el dataset
             oConSql = AbrirConexionSql(strCadenaConexion)
-            'Asigna la sentencia SQL
-            Dim sparam As String = strSQL
-            'Llena el oCmd con la información del sparam y la conexión sql
-            oCmd = New SqlCommand(sparam, oConSql)
+            'Llena el oCmd con la sentencia SQL y la conexión sql
+            oCmd = New SqlCommand(strSQL, oConSql)
             dtAdapter = New SqlDataAdapter(oCmd)
             dtAdapter.Fill(oDs)
             oConSql.Close()

@@ -5,10 +5,8 @@ Public Class Sqls_SIA
 
         Dim Conn As New OleDb.OleDbConnection(SqlQueryCliente.GetConexEvtato)
         Dim Cmd As OleDb.OleDbCommand
-        Dim varQueryInDB As String
-        varQueryInDB = Query
         Conn.Open()
-        Cmd = New OleDb.OleDbCommand(varQueryInDB, Conn)
+        Cmd = New OleDb.OleDbCommand(Query, Conn)
         For Each Parametro As Object In Parametros
             Cmd.Parameters.AddWithValue("?", Parametro)
         Next
@@ -25,8 +23,6 @@ Public Class Sqls_SIA
 
         Dim Conn As New OleDb.OleDbConnection(SqlQueryCliente.GetConexEvtato)
         Dim MyDataAdapter As OleDb.OleDbDataAdapter
-
-        MyDataAdapter = New OleDb.OleDbDataAdapter()
 
         MyDataAdapter = New OleDb.OleDbDataAdapter(dm_str_SqlQuery, Conn)
         For Each Parametro As Object In Parametros
