@@ -483,7 +483,7 @@ Public Class Formateo
 
       For x = 1 To str_Cadena.Length
 
-        Letra_Cadena = CStr(Mid(str_Cadena, x, 1))
+        Letra_Cadena = Mid(str_Cadena, x, 1)
 
         If Letra_Cadena <> "-" Then
                    

@@ -36,7 +36,7 @@ Public Class FuncionesConObjetos
                     'valido que el valor a buscar sea del mismo tipo de dato que el campo que esta buscando
                     Dim str_TipoCampo As String
                     'recupero le tipo de campo a buscar
-                    str_TipoCampo = CStr(ds_General.Tables(v_Tabla).Columns(str_CampoBuscar).DataType.Name)
+                    str_TipoCampo = ds_General.Tables(v_Tabla).Columns(str_CampoBuscar).DataType.Name
                     Select Case str_TipoCampo
                         Case "Decimal", "Int32", "Int16", "Int64", "Double", "Single"
                             If IsNumeric(str_ValorBuscar) = False Then

@@ -16,7 +16,7 @@ Public Class FuncionesDebugeo
 
             Return ""
         Catch ex As Exception
-            Return ex.Message.ToString
+            Return ex.Message
         End Try
     End Function
 

@@ -111,7 +111,7 @@ Public Class FuncionesEspecificas
 
         datFecha_Mod = str_Fecha_Validar
         varAsigna = Weekday(CDate(str_Fecha_Validar))
-        str_Fecha_DevolverV = CDate(datFecha_Mod)
+        str_Fecha_DevolverV = datFecha_Mod
         Select Case varAsigna
             Case 1
                 str_Fecha_DevolverV = DateAdd("d", 1, datFecha_Mod)
@@ -130,7 +130,7 @@ Public Class FuncionesEspecificas
             datFecha_Mod = str_Fecha_Validar
             datFecha_Mod = DateAdd("d", -1, datFecha_Mod)
             varAsigna = Weekday(datFecha_Mod)
-            str_Fecha_DevolverV = CDate(datFecha_Mod)
+            str_Fecha_DevolverV = datFecha_Mod
             Select Case varAsigna
                 Case 1
                     str_Fecha_DevolverV = DateAdd("d", -2, datFecha_Mod)
@@ -149,7 +149,7 @@ Public Class FuncionesEspecificas
         Dim str_Fecha_Devolver As String
         Try
             datFechaDeTrabajo = CDate(str_Fecha)
-            str_Fecha_Devolver = CDate(datFechaDeTrabajo)
+            str_Fecha_Devolver = datFechaDeTrabajo
 
             datFechaDeTrabajo = DateAdd(DateInterval.Month, Val(str_NoMeses), datFechaDeTrabajo)
             If CDbl(int_TipoFormato) = 1 Then
@@ -220,7 +220,7 @@ Public Class FuncionesEspecificas
             Proceso = System.Diagnostics.Process.Start(psi)
             Return ""
         Catch ex As Exception
-            Return ex.Message.ToString
+            Return ex.Message
         End Try
 
     End Function
@@ -274,7 +274,7 @@ Public Class FuncionesEspecificas
         Catch ex As Exception
 
             str_Resultados(0) = "0"
-            str_Resultados(1) = ex.Message.ToString
+            str_Resultados(1) = ex.Message
             Return str_Resultados
 
         End Try
@@ -303,7 +303,7 @@ Public Class FuncionesEspecificas
             End If
 
         Catch ex As Exception
-            Return "Error: " & ex.Message.ToString
+            Return "Error: " & ex.Message
 
         End Try
     End Function

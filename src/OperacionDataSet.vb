@@ -169,11 +169,11 @@ Public Class OperacionDataSet
         ' The sort expression comes from the grid's "SortExpr" attribute, for example "Nombre
         ' DESC". If it is missing or empty, the view keeps whatever Sort it already had.
         MIOrdenActual = dg_General.Attributes.Item("SortExpr")
-        If MIOrdenActual IsNot Nothing AndAlso MIOrdenActual.ToString <> "" Then
+        If MIOrdenActual IsNot Nothing AndAlso MIOrdenActual <> "" Then
             ' DefaultView returns the same instance every time, so this sorts the view already
             ' assigned to the grid.
             dv_OrdenadaCambiada = ds_General.Tables.Item(objNumero).DefaultView
-            dv_OrdenadaCambiada.Sort = MIOrdenActual.ToString
+            dv_OrdenadaCambiada.Sort = MIOrdenActual
             Return dv_OrdenadaCambiada
         Else
             Return dv_OrdenadaCambiada
@@ -215,12 +215,12 @@ Public Class OperacionDataSet
         'Ordenar en la dirección indicada
         If MiOrdenActual <> "" Then dv_OrdenadaCambiada.Sort = MiOrdenActual & " " & Orden
 
-        If MiOrdenActual IsNot Nothing AndAlso MiOrdenActual.ToString <> "" Then
+        If MiOrdenActual IsNot Nothing AndAlso MiOrdenActual <> "" Then
             ' This is the same DefaultView instance, so the Sort set here replaces the one set
             ' above with the same value.
             dv_OrdenadaCambiada = MyDataSet.Tables.Item(objNumero).DefaultView
             'Volver a ordenar en base a la columna indicada
-            dv_OrdenadaCambiada.Sort = MiOrdenActual.ToString & " " & Orden
+            dv_OrdenadaCambiada.Sort = MiOrdenActual & " " & Orden
             Return dv_OrdenadaCambiada
         Else
             Return dv_OrdenadaCambiada

@@ -31,7 +31,7 @@ Public Class Operaciones_SQL
         Catch ex As Exception
             ' Failures never raise an exception to the caller. They return a data set built
             ' with the flag "0" and the exception message, so callers must check the flag.
-            Return OValidaciones.CreaDataSetError("0", ex.Message.ToString)
+            Return OValidaciones.CreaDataSetError("0", ex.Message)
         Finally
             If oConSql IsNot Nothing Then oConSql.Close()
         End Try

@@ -295,7 +295,7 @@ Public Class Validaciones
             Next
             Return "--"
         Catch ex As Exception
-            Return ex.Message.ToString
+            Return ex.Message
         End Try
     End Function
 #End Region
