@@ -106,35 +106,35 @@ Public Class FuncionesEspecificas
     Public Function ProximoDiaHabil(ByVal str_Fecha_Validar As String) As String
 
         Dim datFecha_Mod As Date
-        Dim varAsigna As Integer
+        Dim DiaSemana As Integer
         Dim str_Fecha_DevolverV As String
 
         datFecha_Mod = str_Fecha_Validar
-        varAsigna = Weekday(CDate(str_Fecha_Validar))
+        DiaSemana = Weekday(CDate(str_Fecha_Validar))
         str_Fecha_DevolverV = datFecha_Mod
-        Select Case varAsigna
-            Case 1
+        Select Case DiaSemana
+            Case vbSunday
                 str_Fecha_DevolverV = DateAdd("d", 1, datFecha_Mod)
-            Case 7
+            Case vbSaturday
                 str_Fecha_DevolverV = DateAdd("d", 2, datFecha_Mod)
         End Select
         Return str_Fecha_DevolverV
     End Function
     Public Function ProximoDiaHabilAnterior(ByVal str_Fecha_Validar As String) As String
         Dim datFecha_Mod As Date
-        Dim varAsigna As Integer
+        Dim DiaSemana As Integer
         Dim str_Fecha_DevolverV As String
 
         Try
 
             datFecha_Mod = str_Fecha_Validar
             datFecha_Mod = DateAdd("d", -1, datFecha_Mod)
-            varAsigna = Weekday(datFecha_Mod)
+            DiaSemana = Weekday(datFecha_Mod)
             str_Fecha_DevolverV = datFecha_Mod
-            Select Case varAsigna
-                Case 1
+            Select Case DiaSemana
+                Case vbSunday
                     str_Fecha_DevolverV = DateAdd("d", -2, datFecha_Mod)
-                Case 7
+                Case vbSaturday
                     str_Fecha_DevolverV = DateAdd("d", -1, datFecha_Mod)
             End Select
             Return str_Fecha_DevolverV
