@@ -341,46 +341,46 @@ Public Class FuncionesEspecificas
         Dim sr As String
         Dim str1 As String = FormateaDatoServidor10(Valor1, NoDecimales)
         Dim str2 As String = FormateaDatoServidor10(Valor2, NoDecimales)
-        Dim reint As Double
+        Dim dResultado As Double
         'Evaluando operación
         If OperacionAritmetica = "+" Then
-            reint = CDbl(str1) + CDbl(str2)
+            dResultado = CDbl(str1) + CDbl(str2)
         ElseIf OperacionAritmetica = "-" Then
-            reint = CDbl(str1) - CDbl(str2)
+            dResultado = CDbl(str1) - CDbl(str2)
         ElseIf OperacionAritmetica = "*" Then
-            reint = CDbl(str1) * CDbl(str2)
+            dResultado = CDbl(str1) * CDbl(str2)
         ElseIf OperacionAritmetica = "/" Then
-            reint = CDbl(str1) / CDbl(str2)
+            dResultado = CDbl(str1) / CDbl(str2)
         End If
 
-        sr = reint
+        sr = dResultado
         Return sr.Replace(",", ".")
     End Function
     Private Function FormateaDatoServidor10(ByVal sValor As String, ByVal iDecimales As Integer) As String
         Dim arrValor() As String = sValor.Split(".")
-        Dim sCentena As String
-        Dim sDecena As String
+        Dim sEnteros As String
+        Dim sDecimales As String
         Dim lenD As Integer
         If arrValor.Length = 2 Then
-            sCentena = arrValor(0)
-            sDecena = arrValor(1)
+            sEnteros = arrValor(0)
+            sDecimales = arrValor(1)
         Else
-            sCentena = arrValor(0)
-            sDecena = "0"
+            sEnteros = arrValor(0)
+            sDecimales = "0"
         End If
         Dim dato As String
         If iDecimales = 0 Then
-            dato = sCentena
+            dato = sEnteros
         Else
-            lenD = sDecena.Length
+            lenD = sDecimales.Length
             If lenD > iDecimales Then
-                sDecena = sDecena.Substring(0, iDecimales)
-                lenD = sDecena.Length
+                sDecimales = sDecimales.Substring(0, iDecimales)
+                lenD = sDecimales.Length
             End If
             For cont As Integer = lenD To iDecimales - 1
-                sDecena = sDecena & "0"
+                sDecimales = sDecimales & "0"
             Next
-            dato = sCentena & "." & sDecena
+            dato = sEnteros & "." & sDecimales
         End If
         Return dato
     End Function
