@@ -33,7 +33,7 @@ Public Class OperacionDataSet
     ''' <param name="Str_NomCampo">Nombre del campo para el filtro</param>
     Public Function ImportarSeleccionadosDeDataSet(ByVal Ds_General As DataSet, ByVal str_NoTabla As String, ByVal str_Seleccionado As String, _
                                          ByVal Str_NomCampo As String) As DataSet
-        Dim DtNoRepetidos As New DataTable
+        Dim DtSeleccionados As New DataTable
         Dim DvFiltrado As DataView
         Dim DrFilaFiltro As DataRowView
         ' Object lets Tables.Item pick the index or the name lookup at run time.
@@ -61,20 +61,20 @@ Public Class OperacionDataSet
                 DvFiltrado.RowFilter = Str_NomCampo & " = " & str_Seleccionado
 
                 'Copiar la estructura de la tabla original
-                DtNoRepetidos = Ds_General.Tables.Item(MIObjNumero).Clone
+                DtSeleccionados = Ds_General.Tables.Item(MIObjNumero).Clone
 
                 'Llenar con datos del Dv
                 For Each DrFilaFiltro In DvFiltrado
                     ' The copy has to be made before the Clear below, because after the Clear
                     ' the original table has no rows left to read.
-                    DtNoRepetidos.ImportRow(DrFilaFiltro.Row)
+                    DtSeleccionados.ImportRow(DrFilaFiltro.Row)
                 Next
 
                 'Borrar totalmente la información de la tabla original
                 Ds_General.Tables.Item(MIObjNumero).Rows.Clear()
 
                 'Convertir el DataTable en DataView
-                DvFiltrado = DtNoRepetidos.DefaultView
+                DvFiltrado = DtSeleccionados.DefaultView
                 ' Every row in the copy already passed this filter, so the view holds the same
                 ' rows.
                 DvFiltrado.RowFilter = Str_NomCampo & " = " & str_Seleccionado
